@@ -176,12 +176,12 @@ Partial Class IP_Disbillpayeealloc
                 End If
 
             Else
-                _genFun.RunScript(Me, "Showerror('Warning','No Bill Found');", False)
+                _genFun.RunScript(Me, "ShowError('Warning','No Bill Found');", False)
             End If
         Catch ex As Exception
             _appSetting.SaveTextToFile("Disbillpayeealloc.aspx.vb; Method Name : " + MethodBase.GetCurrentMethod().Name + _
                                        ", Exception Name: " + ex.Message + " Exception Source : " + ex.Source, Nothing, "", "")
-            _genFun.RunScript(Me, "Showerror('Warning','Something went wrong');", False)
+            _genFun.RunScript(Me, "ShowError('Warning','Something went wrong');", False)
         End Try
     End Sub
 
