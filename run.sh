@@ -19,7 +19,7 @@ psql_admin() { su postgres -c "psql -qtAc \"$1\""; }
     psql_admin "CREATE ROLE hospital LOGIN PASSWORD 'hospital'"
 [ "$(psql_admin "SELECT 1 FROM pg_database WHERE datname = 'hospital'")" = 1 ] ||
     psql_admin "CREATE DATABASE hospital OWNER hospital"
-PGPASSWORD=hospital psql -q -h 127.0.0.1 -U hospital -d hospital -v ON_ERROR_STOP=1 -f db/schema.sql
+PGPASSWORD=hospital PGOPTIONS="-c client_min_messages=warning" psql -q -h 127.0.0.1 -U hospital -d hospital -v ON_ERROR_STOP=1 -f db/schema.sql
 
 # Build: the script libraries, the sign-in stand-in and the page's assembly in src/bin.
 npm install --no-audit --no-fund --silent
