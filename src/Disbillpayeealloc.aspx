@@ -10,6 +10,9 @@
     <link href="../css/NSStyle.css" rel="stylesheet" type="text/css" />
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" />
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
+    <script src="lib/jquery.min.js" type="text/javascript"></script>
+    <script src="lib/jquery-ui.min.js" type="text/javascript"></script>
+    <script src="Disbillpayeealloc.js" type="text/javascript"></script>
 </head>
 <body>
     <form runat="server" id="BedShifting">
@@ -357,7 +360,9 @@
                 </div>
                 <div id="divpaymnt" style="margin-top: 10px">
                     <asp:Button ID="BtnSave" runat="server" CssClass="NewButton" AccessKey="S" Style="height: 30px; width: 100px;
-                        margin-right: 10px; float: right" Text="Save[Alt+S]" UseSubmitBehavior="false" />
+                        margin-right: 10px; float: right" Text="Save[Alt+S]" UseSubmitBehavior="false" OnClientClick="return SaveAlloc();" />
+                    <input type="button" id="BtnCancel" class="NewButton" style="width: 100px; height: 30px;
+                        display: none; margin-right: 10px; float: right" value="Delete" />
                     <input type="button" id="btnClearData" runat="server" accesskey="C" class="NewButton"
                         style="width: 100px; height: 30px;
                         display: none; margin-right: 10px; float: right;"

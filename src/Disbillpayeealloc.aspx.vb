@@ -900,6 +900,16 @@ Partial Class IP_Disbillpayeealloc
     End Function
 
     <WebMethod()> _
+    Public Shared Function CustomerSearch(ByVal paramData As Dictionary(Of String, String)) As Dictionary(Of String, String)
+        Dim customerBLL As New BedShiftListBLL
+        Dim result As New Dictionary(Of String, String)
+        For Each row As DataRow In customerBLL.GetCustomer(paramData.Item("prefix")).Rows
+            result.Add(row("cu_code").ToString(), row("cuc_name").ToString())
+        Next
+        Return result
+    End Function
+
+    <WebMethod()> _
     Public Shared Function GetEmployeedetails(ByVal paramData As Dictionary(Of String, String)) As Dictionary(Of String, String)
 
         Dim EmployeeBLL As New BedShiftListBLL
