@@ -2,7 +2,7 @@ Public Class NewAllocationTests
     <Fact>
     Public Sub SignedInPageShowsTodayAndTheNextAllocationNumber()
         Dim expectedSerial = Exec("SELECT (COALESCE(MAX(dpc_slno::int), 0) + 1)::text FROM payeealloc WHERE mh_code = 'H1' " &
-                                  "AND date_part('year', dpd_eddate) = date_part('year', now())").ToString()
+                                  "AND date_part('year', dpd_eddate) = date_part('year', now())")
         Dim page = Browser.SignedIn().Open("Disbillpayeealloc.aspx")
         Dim today = Date.Today.ToString("dd/MM/yyyy")
         Assert.Equal(today, page.Text("toplbldateval"))

@@ -1,14 +1,10 @@
 Public Class OpenBillTests
-    Private Shared Function OpenPending(bill As Bill) As WebPage
-        Return Browser.SignedIn().Open("Disbillpayeealloc.aspx?from=pending&dmcslno=" + bill.Key)
-    End Function
-
     <Fact>
     Public Sub PendingBillOpensWithAmountCustomerAdvancesAndCreditLimit()
         Dim bill As New Bill(1000, taxCh:=50)
         bill.AddAdvance(200)
         bill.AddAdvance(300)
-        Dim page = OpenPending(bill)
+        Dim page = Browser.SignedIn().OpenPending(bill)
         Assert.Equal(bill.DmNo, page.Value("toptxtbillval"))
         Assert.Equal(bill.Prepared.ToString("dd/MM/yyyy"), page.Value("toptxtbilldateval"))
         Assert.Equal(bill.Key, page.Text("toplblpatientval"))
@@ -46,7 +42,7 @@ Public Class OpenBillTests
     Public Sub BillHeldByAnotherUserWarnsAndClears()
         Dim bill As New Bill(500)
         Exec("INSERT INTO billlock VALUES (@k, 'ADMIN', 'WS-7', 'nurse')", "k", bill.Key)
-        Dim page = OpenPending(bill)
+        Dim page = Browser.SignedIn().OpenPending(bill)
         Assert.True(page.Has("ShowError('Warning','Bill edting not completed by Administrator, Machine : WS-7')"))
         Assert.Equal("000000", page.Value("toptxtbillval"))
         Assert.Empty(page.Rows("txtcust"))
@@ -59,7 +55,7 @@ Public Class OpenBillTests
         bill.AddAdvance(150)
         Exec("UPDATE ipparam SET ipc_alloc_defadvsel = 'Y' WHERE mh_code = 'H1'")
         Try
-            Dim page = OpenPending(bill)
+            Dim page = Browser.SignedIn().OpenPending(bill)
             Assert.Equal(2, page.Rows("chkadv").Where(Function(n) page.Fields.ContainsKey(n)).Count())
         Finally
             Exec("UPDATE ipparam SET ipc_alloc_defadvsel = 'N' WHERE mh_code = 'H1'")

@@ -5,20 +5,22 @@ Public Module Db
     Private ReadOnly ConnectionString As String = If(Environment.GetEnvironmentVariable("TEST_DB"),
         "Host=127.0.0.1;Database=hospital;Username=hospital;Password=hospital")
 
-    Public Function Exec(sql As String, ParamArray args() As Object) As Object
+    ' Runs the SQL; returns the first value as text, Nothing for no row or NULL.
+    Public Function Exec(sql As String, ParamArray args() As Object) As String
         Using conn As New NpgsqlConnection(ConnectionString)
             conn.Open()
             Using cmd As New NpgsqlCommand(sql, conn)
                 For i = 0 To args.Length - 2 Step 2
                     cmd.Parameters.AddWithValue(CStr(args(i)), If(args(i + 1), DBNull.Value))
                 Next
-                Return cmd.ExecuteScalar()
+                Dim result = cmd.ExecuteScalar()
+                Return If(result Is Nothing OrElse IsDBNull(result), Nothing, result.ToString())
             End Using
         End Using
     End Function
 
     Public Function NextAllocNo() As String
-        Return Exec("SELECT lpad((COALESCE(MAX(dp_no::int), 0) + 1)::text, 6, '0') FROM payeealloc WHERE mh_code = 'H1'").ToString()
+        Return Exec("SELECT lpad((COALESCE(MAX(dp_no::int), 0) + 1)::text, 6, '0') FROM payeealloc WHERE mh_code = 'H1'")
     End Function
 End Module
 
@@ -53,11 +55,11 @@ Public Class Bill
         Return name + Key
     End Function
 
-    Public Function Saved(column As String) As Object
+    Public Function Saved(column As String) As String
         Return Exec($"SELECT {column} FROM payeealloc WHERE dmc_slno = @k ORDER BY dpn_rowslno LIMIT 1", "k", Key)
     End Function
 
-    Public Function Column(name As String) As Object
+    Public Function Column(name As String) As String
         Return Exec($"SELECT {name} FROM dischargebill WHERE dmc_slno = @k", "k", Key)
     End Function
 End Class
@@ -111,11 +113,16 @@ Public Class WebPage
         Return Regex.Matches(Html, "name=""(rptList\d\$ctl\d+\$" + id + ")""").Select(Function(m) m.Groups(1).Value).ToList()
     End Function
 
+    ' Texts of the labels with that ID in every repeater row, in order.
+    Public Function Labels(id As String) As String()
+        Return Regex.Matches(Html, "id=""rptList\d_ctl\d+_" + id + "(_\d+)?""[^>]*>([^<]*)<").Select(Function(m) WebUtility.HtmlDecode(m.Groups(2).Value).Trim()).ToArray()
+    End Function
+
     ' Works out the totals into the hidden fields, as the page's script does before a postback.
     Public Sub SetTotals()
         Dim left = Rows("rpttxtamnt").Sum(Function(n) Decimal.Parse(Fields(n)))
-        Dim advance = Rows("chkadv").Where(Function(n) Fields.ContainsKey(n)) _
-            .Sum(Function(n) Decimal.Parse(Text(n.Replace("$", "_").Replace("chkadv", "lbladvbal"))))
+        Dim ticks = Rows("chkadv"), balances = Labels("lbladvbal")
+        Dim advance = Enumerable.Range(0, ticks.Count).Where(Function(i) Fields.ContainsKey(ticks(i))).Sum(Function(i) Decimal.Parse(balances(i)))
         Dim payable = Decimal.Parse(Fields("hdntotlblAmnval")) - left - advance
         Fields("hidlbltotleftval") = left.ToString()
         Fields("hidlbltotAdvVal") = advance.ToString()
@@ -136,6 +143,16 @@ Public Class Browser
     Public Function Open(path As String) As WebPage
         Dim response = _client.GetAsync(path).Result
         Return New WebPage(response.RequestMessage.RequestUri.ToString(), response.Content.ReadAsStringAsync().Result)
+    End Function
+
+    Public Function OpenPending(bill As Bill) As WebPage
+        Return Open("Disbillpayeealloc.aspx?from=pending&dmcslno=" + bill.Key)
+    End Function
+
+    ' Saves as the Save button does: the script works out the totals, then posts BtnsevrSave.
+    Public Function Save(page As WebPage, ParamArray changes() As String) As WebPage
+        page.SetTotals()
+        Return PostBack(page, "BtnsevrSave", changes)
     End Function
 
     ' Posts the page back as __doPostBack(target) would, with the fields changed (Nothing unticks a box).
