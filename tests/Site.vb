@@ -69,6 +69,7 @@ Public Class WebPage
     Public ReadOnly Url As String
     Public ReadOnly Html As String
     Public ReadOnly Fields As New Dictionary(Of String, String)
+    Private ReadOnly Inputs As New Dictionary(Of String, String)
 
     Public Sub New(url As String, html As String)
         Me.Url = url
@@ -77,7 +78,8 @@ Public Class WebPage
             Dim name = Attr(tag.Value, "name"), type = If(Attr(tag.Value, "type"), "text")
             If name Is Nothing OrElse type = "image" OrElse type = "button" OrElse type = "submit" Then Continue For
             If type = "checkbox" AndAlso Not tag.Value.Contains(" checked=") Then Continue For
-            Fields(name) = If(Attr(tag.Value, "value"), If(type = "checkbox", "on", ""))
+            Inputs(name) = If(Attr(tag.Value, "value"), If(type = "checkbox", "on", ""))
+            If Not tag.Value.Contains(" disabled=") Then Fields(name) = Inputs(name)
         Next
         For Each area As Match In Regex.Matches(html, "<textarea\b[^>]*name=""([^""]*)""[^>]*>(.*?)</textarea>", RegexOptions.Singleline)
             Fields(area.Groups(1).Value) = WebUtility.HtmlDecode(area.Groups(2).Value)
@@ -91,12 +93,13 @@ Public Class WebPage
 
     ' The form name of a control, given its ID (the first one, or the one in a repeater row).
     Public Function Name(id As String) As String
-        Return Fields.Keys.Concat(Regex.Matches(Html, "name=""([^""]*)""").Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value))) _
+        Return Regex.Matches(Html, "name=""([^""]*)""").Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)) _
             .First(Function(k) k = id OrElse k.EndsWith("$" + id))
     End Function
 
+    ' The value of an input, disabled or not.
     Public Function Value(id As String) As String
-        Return Fields(Name(id))
+        Return Inputs(Name(id))
     End Function
 
     ' The text of the element with that client ID.
