@@ -68,7 +68,6 @@ Partial Class IP_Disbillpayeealloc
                     getsinglebillSearchLoadmode(Request("dpno").ToString(), Request("dmcslno").ToString())
                     _genFun.RunScript(Me, "$('.todisable').attr('disabled','disabled'); $('.todisableserver').css('display','none'); $('#chkstaffcredit').css('display','none'); ", True)
                     getCreditAmount(hidipno.Value, "E")
-                    _genFun.RunScript(Me, "$('#BtnCancel').show();", True)
 
                 Else
                     toptxtbillval.Focus()

@@ -9,7 +9,7 @@
         Dim userCode As String = Request("user")
         If String.IsNullOrEmpty(userCode) Then Return
         Dim users As Data.DataTable = Cylaza.Mediware.CAS.SqlDataLayer.SqlHelper.Query(
-            "SELECT us_code, usc_name, mh_code, cn_code FROM users WHERE us_code = @us", "us", userCode.Trim().ToUpper())
+            "SELECT us_code, usc_name, mh_code, cn_code FROM users WHERE us_code = @us", "us", userCode.Trim())
         If users.Rows.Count = 0 Then
             lblMessage.Text = "Unknown user"
             Return
