@@ -17,10 +17,9 @@ Namespace Cylaza.Mediware.CAS.Core
             ScriptManager.RegisterStartupScript(page, page.GetType(), Guid.NewGuid().ToString(), script, True)
         End Sub
 
-        ' Reads text in the given format (or, failing that, in the culture's own) into result.
+        ' Reads text in the given format into result.
         Public Function ConvertToDate(ByVal text As String, ByRef result As DateTime, ByVal format As String) As Boolean
-            Return DateTime.TryParseExact(text, format, Globalization.CultureInfo.CurrentCulture, Globalization.DateTimeStyles.None, result) _
-                OrElse DateTime.TryParse(text, result)
+            Return DateTime.TryParseExact(text, format, Globalization.CultureInfo.CurrentCulture, Globalization.DateTimeStyles.None, result)
         End Function
 
         Public Function GetDateString(ByVal day As DateTime, ByVal format As String) As String
