@@ -5,8 +5,7 @@ Public Class RowsAndSaveTests
     Private Function WithSecondRow(bill As Bill, firstAmount As String, amount As String) As WebPage
         Dim page = _user.OpenPending(bill)
         Dim other = bill.AddCustomer("Other")
-        Return _user.Click(page, page.Name("imgAdd"), page.Rows("rpttxtamnt")(0), firstAmount,
-                           page.Name("txtcustfoot"), other, page.Name("hidcustfoot"), other, page.Name("rpttxtamntfoot"), amount)
+        Return _user.AddRow(page, other, other, amount, page.Rows("rpttxtamnt")(0), firstAmount)
     End Function
 
     Private Shared Function Values(page As WebPage, id As String) As String()
@@ -58,8 +57,8 @@ Public Class RowsAndSaveTests
     Public Sub AddRowRefusesADuplicateAZeroAmountNoCustomerAndTooMuchCredit()
         Dim bill As New Bill(1000)
         Dim page = _user.OpenPending(bill)
-        Dim add = Function(customer As String, amount As String, firstAmount As String) _user.Click(page, page.Name("imgAdd"),
-            page.Rows("rpttxtamnt")(0), firstAmount, page.Name("txtcustfoot"), customer, page.Name("hidcustfoot"), customer, page.Name("rpttxtamntfoot"), amount)
+        Dim add = Function(customer As String, amount As String, firstAmount As String) _
+            _user.AddRow(page, customer, customer, amount, page.Rows("rpttxtamnt")(0), firstAmount)
         Dim other = bill.AddCustomer("Other")
         Assert.True(add(bill.CuCode, "10", "500").Has("ShowError('Warning','Customer already exists')"))
         Assert.True(add(other, "0", "500").Has("ShowError('Warning','Customer amount cannot be zero')"))

@@ -175,6 +175,12 @@ Public Class Browser
         Return PostBack(page, "", changes.Concat({name + ".x", "1", name + ".y", "1"}).ToArray())
     End Function
 
+    ' Adds a row as the footer's OK image does, with the footer's customer and amount.
+    Public Function AddRow(page As WebPage, name As String, code As String, amount As String, ParamArray changes() As String) As WebPage
+        Return Click(page, page.Name("imgAdd"), changes.Concat({page.Name("txtcustfoot"), name, page.Name("hidcustfoot"), code,
+                                                               page.Name("rpttxtamntfoot"), amount}).ToArray())
+    End Function
+
     ' Calls a page method with {"paramData": {...}} and returns its answer's "d".
     Public Function CallMethod(method As String, ParamArray pairs() As String) As Dictionary(Of String, String)
         Dim param As New Dictionary(Of String, String)

@@ -41,8 +41,7 @@ Public Class StaffCreditTests
 
     Private Function WithStaffRow(bill As Bill) As WebPage
         Dim page = _user.OpenPending(bill)
-        Return _user.Click(page, page.Name("imgAdd"), "chkstaffcredit", "on", "txtstaffcredit", _alias, page.Rows("rpttxtamnt")(0), "700",
-                           page.Name("txtcustfoot"), "Staff Credit", page.Name("hidcustfoot"), "STAFF", page.Name("rpttxtamntfoot"), "300")
+        Return _user.AddRow(page, "Staff Credit", "STAFF", "300", "chkstaffcredit", "on", "txtstaffcredit", _alias, page.Rows("rpttxtamnt")(0), "700")
     End Function
 
     <Fact>
