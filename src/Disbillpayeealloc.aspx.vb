@@ -237,7 +237,7 @@ Partial Class IP_Disbillpayeealloc
                     drre("slno") = "1"
                     drre("customer") = hidcucname.Value
                     drre("cucode") = hidmaincucode.Value
-                    drre("amount") = hdntotlblAmnval.Value
+                    drre("amount") = IIf(Val(disbillsingle.Rows(0)("DMN_FINALCREDIT")) = 0, hdntotlblAmnval.Value, disbillsingle.Rows(0)("DMN_FINALCREDIT"))
                     drre("HIC_SLNO") = hidHospInsSlno.Value
                     custDT.Rows.Add(drre)
 

@@ -22,7 +22,7 @@ Public Class OpenBillTests
 
     <Fact>
     Public Sub BillIsFoundByItsNumberAndDate()
-        Dim bill As New Bill(800)
+        Dim bill As New Bill(800, finalCredit:=650)
         Dim user = Browser.SignedIn()
         Dim page = user.Open("Disbillpayeealloc.aspx")
         page = user.PostBack(page, "BtntxtclickServr", "toptxtbillval", CInt(bill.DmNo).ToString(),
@@ -30,6 +30,7 @@ Public Class OpenBillTests
         Assert.Equal(bill.Key, page.Value("hiddmcslno"))
         Assert.Equal("800.00", page.Text("toplblbillamntval"))
         Assert.Equal({"Insurer " + bill.Key}, page.Rows("txtcust").Select(Function(n) page.Fields(n)))
+        Assert.Equal("650", Decimal.Parse(page.Fields(page.Rows("rpttxtamnt")(0))).ToString("0"))
     End Sub
 
     <Fact>
