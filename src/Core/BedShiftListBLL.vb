@@ -161,6 +161,7 @@ Namespace Cylaza.Mediware.CAS.Core
                         "ho", hoCode, "dpno", alloc.DP_NO, "slno", dmcSlno)
                     Dim removed As Integer = db.ExecuteNonQuery("DELETE FROM payeealloc WHERE mh_code = @ho AND dp_no = @dpno AND dmc_slno = @slno",
                                                                 "ho", hoCode, "dpno", alloc.DP_NO, "slno", dmcSlno)
+                    If removed = 0 Then Return False
                     For Each adv As DisbillpayeeAdvanceDto In mast.DisbillpayeeAdvance
                         db.ExecuteNonQuery("UPDATE advanceadjust SET oac_cancel = @cancel WHERE ar_slno = @ar AND dmc_slno = @slno AND oac_cancel IS NULL",
                                            "cancel", adv.OAC_CANCEL, "ar", adv.AR_SLNO, "slno", dmcSlno)
@@ -169,7 +170,6 @@ Namespace Cylaza.Mediware.CAS.Core
                                        "VALUES (@ho, @dpno, @date, @slno, @us, @osuser, @machine, @reason)",
                                        "ho", hoCode, "dpno", alloc.DP_NO, "date", alloc.DPD_DATE, "slno", dmcSlno, "us", alloc.US_CODE,
                                        "osuser", mast.OSUSER, "machine", mast.MACHINE, "reason", reason)
-                    If removed = 0 Then Return False
                     db.Commit()
                 End Using
                 Return True
