@@ -19,7 +19,7 @@ Public Class ViewAndDeleteTests
     End Function
 
     Private Function Delete(page As WebPage) As WebPage
-        Return _user.PostBack(page, "BtndeleteServr", "hidReason", "wrong payer")
+        Return _user.PostBack(page, "BtndeleteServr", "hidReason", "wrong payer's")
     End Function
 
     <Fact>
@@ -43,8 +43,8 @@ Public Class ViewAndDeleteTests
         Assert.Equal("0:0:0:", Exec("SELECT dmn_credit::float || ':' || dmn_ptpayable::float || ':' || dmn_advancech::float || ':' || " &
                                     "COALESCE(dmc_cacr, '') FROM dischargebill WHERE dmc_slno = @k", "k", _bill.Key))
         Assert.Equal("Y", Exec("SELECT oac_cancel FROM advanceadjust WHERE ar_slno = @ar", "ar", _advance))
-        Assert.Equal("wrong payer:ADMIN", Exec("SELECT reason || ':' || us_code FROM payeeallocdel WHERE dmc_slno = @k AND dp_no = @n",
-                                               "k", _bill.Key, "n", _number))
+        Assert.Equal("wrong payer's:ADMIN", Exec("SELECT reason || ':' || us_code FROM payeeallocdel WHERE dmc_slno = @k AND dp_no = @n",
+                                                 "k", _bill.Key, "n", _number))
         Dim pending = _user.OpenPending(_bill)
         Assert.Equal(2, pending.Rows("chkadv").Count)
     End Sub

@@ -169,7 +169,7 @@ Namespace Cylaza.Mediware.CAS.Core
                     db.ExecuteNonQuery("INSERT INTO payeeallocdel (mh_code, dp_no, dpd_date, dmc_slno, us_code, osuser, machine, reason) " &
                                        "VALUES (@ho, @dpno, @date, @slno, @us, @osuser, @machine, @reason)",
                                        "ho", hoCode, "dpno", alloc.DP_NO, "date", alloc.DPD_DATE, "slno", dmcSlno, "us", alloc.US_CODE,
-                                       "osuser", mast.OSUSER, "machine", mast.MACHINE, "reason", reason)
+                                       "osuser", mast.OSUSER, "machine", mast.MACHINE, "reason", reason.Replace("''", "'"))
                     db.Commit()
                 End Using
                 Return True
