@@ -14,7 +14,7 @@ function showTotal(label, hidden, value, decimals) {
     $('#' + hidden).val(value.toFixed(decimals));
 }
 
-// Works out the totals and sets up what an UpdatePanel refresh replaces; the server runs it after every load.
+// Works out the totals and sets up what an UpdatePanel refresh replaces; pageLoad runs it after every load and refresh.
 function setPageNation() {
     var decimals = parseInt($('#hfDecimalCount').val(), 10) || 0;
     var left = 0, right = 0, advance = 0;
@@ -43,6 +43,11 @@ function setPageNation() {
         select: function (e, ui) { $('[id$=hidcustfoot]').val(ui.item.code); }
     });
     $('#divEmployeeDetails').toggle($('#chkstaffcredit').is(':checked'));
+}
+
+// ASP.NET AJAX calls pageLoad after the first load and after each UpdatePanel refresh.
+function pageLoad() {
+    setPageNation();
 }
 
 function callPage(method, paramData, done) {
