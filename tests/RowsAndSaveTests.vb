@@ -38,15 +38,17 @@ Public Class RowsAndSaveTests
         Dim number = NextAllocNo()
         Dim page = WithSecondRow(bill, "500", "200")
         page.Fields(page.Rows("chkadv")(0)) = "on"
-        page = _user.Save(page)
-        Assert.True(page.Has("ShowError('Info','Saved Successfully. Allocation No: " + number + "')"))
-        Assert.True(page.Has("showconfirmrecp();"))
+        Dim saved = _user.Save(page)
+        Assert.True(saved.Has("ShowError('Info','Saved Successfully. Allocation No: " + number + "')"))
+        Assert.True(saved.Has("showconfirmrecp();"))
+        Assert.True(_user.Save(page).Has("ShowError('Warning','Allocation already saved for this bill')"))
+        Assert.Equal(number, Exec("SELECT string_agg(DISTINCT dp_no, ',') FROM payeealloc WHERE dmc_slno = @k", "k", bill.Key))
         Assert.Equal("R:" + bill.CuCode + ":500:0 R:Other" + bill.Key + ":200:0 C::0:100",
                      Exec("SELECT string_agg(dmc_cacr || ':' || COALESCE(cu_code, '') || ':' || dpn_credit::float || ':' || dpn_ptpayable::float, ' ' " &
                           "ORDER BY dpn_rowslno) FROM payeealloc WHERE dmc_slno = @k AND dp_no = @n", "k", bill.Key, "n", number))
         Assert.Equal("700:100:200:R:CLM" + bill.Key, Exec("SELECT dmn_credit::float || ':' || dmn_ptpayable::float || ':' || " &
                      "dmn_advancech::float || ':' || dmc_cacr || ':' || dmc_insclaim FROM dischargebill WHERE dmc_slno = @k", "k", bill.Key))
-        Assert.Equal(advance, Exec("SELECT ar_slno FROM advanceadjust WHERE dmc_slno = @k AND oac_cancel IS NULL", "k", bill.Key))
+        Assert.Equal(advance + ":1", Exec("SELECT min(ar_slno) || ':' || count(*) FROM advanceadjust WHERE dmc_slno = @k AND oac_cancel IS NULL", "k", bill.Key))
 
         Dim search = _user.Open("Disbillpayeealloc.aspx")
         search = _user.PostBack(search, "BtntxtclickServr", "toptxtbillval", bill.DmNo, "toptxtbilldateval", bill.Prepared.ToString("dd/MM/yyyy"))

@@ -108,12 +108,14 @@ Namespace Cylaza.Mediware.CAS.Core
                                     "AND dpc_faposted = 'Y') THEN '1' ELSE '0' END", "dpno", dpNo, "slno", dmcSlno).ToString()
         End Function
 
-        ' Writes the allocation under a number of its own, the bill's new state and the advances it takes.
+        ' Writes the allocation under a number of its own, the bill's new state and the advances it takes;
+        ' a bill that already has an allocation is refused.
         Public Function SaveDisbillPayeeAlloc(ByVal mast As DisbillpayeeallocDtomast) As String
             Try
                 Using db As New SqlHelper
                     db.BeginTransaction()
                     db.ExecuteNonQuery("LOCK TABLE payeealloc IN SHARE ROW EXCLUSIVE MODE")
+                    If db.ExecuteScalar("SELECT count(*) FROM payeealloc WHERE dmc_slno = @slno", "slno", mast.DMC_SLNO) > 0 Then Return "Allocation already saved for this bill"
                     Dim dpNo As String = db.ExecuteScalar(AllocNoSelect, "ho", mast.MH_CODE).ToString()
                     For Each row As DisbillpayeeallocDto In mast.DisbillpayeeallocList
                         db.ExecuteNonQuery("INSERT INTO payeealloc (mh_code, dp_no, dpn_rowslno, dpc_slno, dpc_finyear, dpd_date, dpd_eddate, " &
