@@ -40,7 +40,9 @@ function setPageNation() {
                 response($.map(customers, function (name, code) { return { label: name, value: name, code: code }; }));
             });
         },
-        select: function (e, ui) { $('[id$=hidcustfoot]').val(ui.item.code); }
+        select: function (e, ui) { $('[id$=hidcustfoot]').val(ui.item.code); },
+        // A name typed but not picked has no customer code: it is cleared, so that Add asks for a customer.
+        change: function (e, ui) { if (!ui.item) $(this).val(''); }
     });
     $('#divEmployeeDetails').toggle($('#chkstaffcredit').is(':checked'));
 }
