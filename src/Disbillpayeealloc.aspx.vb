@@ -920,7 +920,7 @@ Partial Class IP_Disbillpayeealloc
                 result.Add("name", EmployeeDT.Rows(0)("EMC_NAME").ToString())
                 result.Add("age", EmployeeDT.Rows(0)("years").ToString())
                 result.Add("doj", EmployeeDT.Rows(0)("EMD_DOJ").ToString())
-                result.Add("designstion", EmployeeDT.Rows(0)("DSC_DESC").ToString())
+                result.Add("designation", EmployeeDT.Rows(0)("DSC_DESC").ToString())
                 result.Add("department", EmployeeDT.Rows(0)("DPC_DESC").ToString())
                 result.Add("empcode", EmployeeDT.Rows(0)("EM_CODE").ToString())
                 result.Add("emcalias", EmployeeDT.Rows(0)("EMC_ALIAS").ToString())

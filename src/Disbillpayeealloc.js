@@ -149,7 +149,7 @@ $(document).on('click', '#btsearch', function () {
 $(document).on('click', '#grdemployee tbody tr', function () {
     callPage('GetEmployeedetails', { emcalias: $(this).children('td').eq(1).text() }, function (d) {
         if (d.emcalias === '0') { ShowError('Warning', 'No such staff'); return; }
-        fillStaff(d.emcalias, d.name, d.age, d.doj, d.designstion, d.department);
+        fillStaff(d.emcalias, d.name, d.age, d.doj, d.designation, d.department);
         $('#divEmpList').remove();
     });
 });

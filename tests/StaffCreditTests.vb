@@ -35,7 +35,7 @@ Public Class StaffCreditTests
         Dim details = _user.CallMethod("GetEmployeedetails", "emcalias", _alias)
         Assert.Equal("EM" + _alias + "|" + _alias + "|Asha " + _alias + "|40|01/06/2015|Nurse|Surgery",
                      String.Join("|", details("empcode"), details("emcalias"), details("name"), details("age"), details("doj"),
-                                 details("designstion"), details("department")))
+                                 details("designation"), details("department")))
         Assert.Equal("0", _user.CallMethod("GetEmployeedetails", "emcalias", "NO" + _alias)("emcalias"))
     End Sub
 
