@@ -447,29 +447,26 @@ Partial Class IP_Disbillpayeealloc
             Select Case e.CommandName
                 Case "AddRow"
 
-                    Dim rptdata As Repeater
-                    rptdata = rptList1
                     ptcusdummy.Clear()
                     For innerLoop = 0 To rptList1.Items.Count - 1
 
                         drrre = ptcusdummy.NewRow()
-                        If CType(rptdata.Controls(rptList1.Controls.Count - 1).Controls(0).FindControl("hidcustfoot"), HtmlInputHidden).Value = CType(rptdata.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value Then
+                        If CType(rptList1.Controls(rptList1.Controls.Count - 1).Controls(0).FindControl("hidcustfoot"), HtmlInputHidden).Value = CType(rptList1.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value Then
                             genFun.RunScript(Me, "ShowError('Warning','Customer already exists');", False)
                             Exit Select
                         End If
                         drrre("slno") = slno
-                        drrre("customer") = CType(rptdata.Items(innerLoop).FindControl("txtcust"), HtmlInputText).Value
-                        drrre("cucode") = CType(rptdata.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value
-                        drrre("amount") = CType(rptdata.Items(innerLoop).FindControl("rpttxtamnt"), HtmlInputText).Value
-                        drrre("HIC_SLNO") = CType(rptdata.Items(innerLoop).FindControl("hidHospInsSlno"), HtmlInputHidden).Value
-                        totalcredit = totalcredit + Convert.ToDecimal(CType(rptdata.Items(innerLoop).FindControl("rpttxtamnt"), HtmlInputText).Value)
+                        drrre("customer") = CType(rptList1.Items(innerLoop).FindControl("txtcust"), HtmlInputText).Value
+                        drrre("cucode") = CType(rptList1.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value
+                        drrre("amount") = CType(rptList1.Items(innerLoop).FindControl("rpttxtamnt"), HtmlInputText).Value
+                        drrre("HIC_SLNO") = CType(rptList1.Items(innerLoop).FindControl("hidHospInsSlno"), HtmlInputHidden).Value
+                        totalcredit = totalcredit + Convert.ToDecimal(CType(rptList1.Items(innerLoop).FindControl("rpttxtamnt"), HtmlInputText).Value)
                         ptcusdummy.Rows.Add(drrre)
                         slno += 1
 
 
                     Next
 
-                    rptdata = Nothing
                     Dim rptdatafoot As Control
 
                     rptdatafoot = rptList1.Controls(rptList1.Controls.Count - 1).Controls(0)
@@ -513,20 +510,18 @@ Partial Class IP_Disbillpayeealloc
 
                 Case "DeleteRow"
 
-                    Dim rptdata As Repeater
-                    rptdata = rptList1
                     ptcusdummy.Clear()
                     For innerLoop = 0 To rptList1.Items.Count - 1
-                        rptsno = CType(rptdata.Items(innerLoop).FindControl("lblsl"), Label).Text
-                        If e.CommandArgument <> CType(rptdata.Items(innerLoop).FindControl("lblsl"), Label).Text Then
+                        rptsno = CType(rptList1.Items(innerLoop).FindControl("lblsl"), Label).Text
+                        If e.CommandArgument <> CType(rptList1.Items(innerLoop).FindControl("lblsl"), Label).Text Then
 
                             drrre = ptcusdummy.NewRow()
 
                             drrre("slno") = slno
-                            drrre("customer") = CType(rptdata.Items(innerLoop).FindControl("txtcust"), HtmlInputText).Value
-                            drrre("cucode") = CType(rptdata.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value
-                            drrre("amount") = CType(rptdata.Items(innerLoop).FindControl("rpttxtamnt"), HtmlInputText).Value
-                            drrre("HIC_SLNO") = CType(rptdata.Items(innerLoop).FindControl("hidHospInsSlno"), HtmlInputHidden).Value
+                            drrre("customer") = CType(rptList1.Items(innerLoop).FindControl("txtcust"), HtmlInputText).Value
+                            drrre("cucode") = CType(rptList1.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value
+                            drrre("amount") = CType(rptList1.Items(innerLoop).FindControl("rpttxtamnt"), HtmlInputText).Value
+                            drrre("HIC_SLNO") = CType(rptList1.Items(innerLoop).FindControl("hidHospInsSlno"), HtmlInputHidden).Value
                             ptcusdummy.Rows.Add(drrre)
                             slno += 1
 
@@ -536,14 +531,11 @@ Partial Class IP_Disbillpayeealloc
                     ptcusdummy.AcceptChanges()
                     rptList1.DataSource = ptcusdummy
                     rptList1.DataBind()
-                    rptdata = Nothing
             End Select
-            Dim rptdatallop As Repeater
-            rptdatallop = rptList1
             count = 0
             For innerLoop = 0 To rptList1.Items.Count - 1
-                If chkstaffcredit.Checked = True And CType(rptdatallop.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value = hidopccrcode.Value Then
-                    CType(rptdatallop.Items(innerLoop).FindControl("txtcust"), HtmlInputText).Disabled = True
+                If chkstaffcredit.Checked = True And CType(rptList1.Items(innerLoop).FindControl("hidcust"), HtmlInputHidden).Value = hidopccrcode.Value Then
+                    CType(rptList1.Items(innerLoop).FindControl("txtcust"), HtmlInputText).Disabled = True
                     count = 1
                 End If
             Next
@@ -553,7 +545,6 @@ Partial Class IP_Disbillpayeealloc
                     genFun.RunScript(Me, "clearstaffcredit();", True)
                 End If
             End If
-            rptdatallop = Nothing
             genFun.RunScript(Me, "setPageNation();", True)
 
         Catch ex As Exception
@@ -590,13 +581,11 @@ Partial Class IP_Disbillpayeealloc
             Dim disboutadvdto As DisbillpayeeAdvanceDto
             Dim advcount As Integer
             If rptList1.Items.Count > 0 Then
-                Dim rptdata1 As Repeater
-                rptdata1 = rptList1
                 For count As Integer = 0 To rptList1.Items.Count - 1
-                    If Convert.ToDouble(CType(rptdata1.Items(count).FindControl("rpttxtamnt"), HtmlInputText).Value) > 0 Then
+                    If Convert.ToDouble(CType(rptList1.Items(count).FindControl("rpttxtamnt"), HtmlInputText).Value) > 0 Then
                         disboutpatlist = New DisbillpayeeallocDto
                         disboutpatlist.CN_CODE = Session("IpCounter").ToString()
-                        disboutpatlist.CU_CODE = CType(rptdata1.Items(count).FindControl("hidcust"), HtmlInputHidden).Value
+                        disboutpatlist.CU_CODE = CType(rptList1.Items(count).FindControl("hidcust"), HtmlInputHidden).Value
                         disboutpatlist.DMC_CACR = "R"
                         disboutpatlist.DMC_SLNO = hiddmcslno.Value
                         disboutpatlist.DP_NO = _bedshiftlistbll.GetAllocbillno(Session("HoCode").ToString())
@@ -604,28 +593,27 @@ Partial Class IP_Disbillpayeealloc
                         disboutpatlist.DPC_SLNO = hiddpcslno.Value
                         disboutpatlist.DPD_DATE = dpddate
                         disboutpatlist.DPD_EDDATE = DateTime.Now
-                        cusval = CType(rptdata1.Items(count).FindControl("rpttxtamnt"), HtmlInputText).Value
+                        cusval = CType(rptList1.Items(count).FindControl("rpttxtamnt"), HtmlInputText).Value
                         roundcusval = Math.Round(cusval, Convert.ToInt32(hfRoundCredit.Value))
                         disboutpatlist.DPN_CREDIT = roundcusval
                         disboutpatlist.DPN_PTPAYABLE = "0"
-                        disboutpatlist.DPN_ROWSLNO = CType(rptdata1.Items(count).FindControl("lblsl"), Label).Text
+                        disboutpatlist.DPN_ROWSLNO = CType(rptList1.Items(count).FindControl("lblsl"), Label).Text
                         disboutpatlist.IP_NO = hidipno.Value
                         disboutpatlist.MH_CODE = Session("HoCode").ToString()
                         disboutpatlist.PT_NO = toplblpatientval.InnerHtml
                         disboutpatlist.US_CODE = Session("UserCode").ToString()
-                        If chkstaffcredit.Checked = True And CType(rptdata1.Items(count).FindControl("hidcust"), HtmlInputHidden).Value = hidopccrcode.Value Then
+                        If chkstaffcredit.Checked = True And CType(rptList1.Items(count).FindControl("hidcust"), HtmlInputHidden).Value = hidopccrcode.Value Then
                             disboutpatlist.DPC_EMPCODE = txtstaffcredit.Value
                             disboutpatlist.DPC_STAFFCREDIT = "Y"
                         Else
                             disboutpatlist.DPC_EMPCODE = ""
                             disboutpatlist.DPC_STAFFCREDIT = "N"
                         End If
-                        disboutpatlist.HIC_SLNO = CType(rptdata1.Items(count).FindControl("hidHospInsSlno"), HtmlInputHidden).Value
+                        disboutpatlist.HIC_SLNO = CType(rptList1.Items(count).FindControl("hidHospInsSlno"), HtmlInputHidden).Value
                         disboutpatmast.DisbillpayeeallocList.Add(disboutpatlist)
 
                     End If
                 Next
-                rptdata1 = Nothing
             End If
 
 
