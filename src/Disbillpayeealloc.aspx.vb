@@ -433,9 +433,6 @@ Partial Class IP_Disbillpayeealloc
             Dim slno As Integer = 1
             Dim innerLoop As Integer
             Dim totalcredit As Decimal = 0.0
-            Dim rptcompCount, rptrowcount As Integer
-            Dim rptsno As String
-            Dim customer As String
             Dim count As Integer
             Dim genFun As New GenFunction
             ptcusdummy.Columns.Add("slno")
@@ -512,7 +509,6 @@ Partial Class IP_Disbillpayeealloc
 
                     ptcusdummy.Clear()
                     For innerLoop = 0 To rptList1.Items.Count - 1
-                        rptsno = CType(rptList1.Items(innerLoop).FindControl("lblsl"), Label).Text
                         If e.CommandArgument <> CType(rptList1.Items(innerLoop).FindControl("lblsl"), Label).Text Then
 
                             drrre = ptcusdummy.NewRow()
@@ -777,8 +773,6 @@ Partial Class IP_Disbillpayeealloc
     Private Sub delbillRights()
         Dim menuDataBLL As New MenuBLL
         Dim chkrgtDT As New DataTable
-        Dim sbr As New StringBuilder
-        Dim chkallow As String = ""
         chkrgtDT = menuDataBLL.GetUserMenuData(Session("HoCode"), Session("UserCode"), Session("UserName"), "IP", "S", "")
         If chkrgtDT.Rows.Count > 0 Then
             For count As Integer = 0 To chkrgtDT.Rows.Count - 1
@@ -846,7 +840,6 @@ Partial Class IP_Disbillpayeealloc
 
     <WebMethod()> _
     Public Shared Function EmployeeSearch(ByVal paramData As Dictionary(Of String, String)) As Dictionary(Of String, String)
-        Dim clsBill As New OPBillBLL
         Dim result As New Dictionary(Of String, String)
         Dim hospitalBLL As New BedShiftListBLL
         Dim sb As New StringBuilder
@@ -999,10 +992,8 @@ Partial Class IP_Disbillpayeealloc
             If _dtblocked.Rows.Count > 0 Then
                 Dim user As String
                 Dim machine As String
-                Dim OSuser As String
                 user = If(IsDBNull(_dtblocked.Rows(0)("USC_NAME")), "", _dtblocked.Rows(0)("USC_NAME"))
                 machine = If(IsDBNull(_dtblocked.Rows(0)("TRC_MACHINE")), "", _dtblocked.Rows(0)("TRC_MACHINE"))
-                OSuser = If(IsDBNull(_dtblocked.Rows(0)("TRC_OSUSER")), "", _dtblocked.Rows(0)("TRC_OSUSER"))
                 _genFun.RunScript(Me, "ShowError('Warning','Bill edting not completed by " + user + ", Machine : " + machine + "');", False)
                 clearfields()
             End If
