@@ -45,7 +45,7 @@ Partial Class IP_Disbillpayeealloc
                 Dim hospitalBLL As New HospitalBLL
                 Dim hospitalCriteria As New Criteria
                 hospitaldto = hospitalBLL.Retrieve(hospitalCriteria)(0)
-                hfDecimalCount.Value = Convert.ToDecimal(hospitaldto.HospitalDecimal)
+                hfDecimalCount.Value = hospitaldto.HospitalDecimal
                 If Request("from") = "pending" Then
 
                     toplblallocval.InnerHtml = _bedshiftlistbll.GetAllocbillno(Session("HoCode").ToString())
@@ -556,7 +556,6 @@ Partial Class IP_Disbillpayeealloc
         Dim setbll As SettingsBLL
         setbll = New SettingsBLL
         Dim pytc As DataTable
-        pytc = New DataTable
         pytc = _bedshiftlistbll.GetIPparamdetl(Session("HoCode").ToString())
         hfRoundFigure.Value = pytc.Rows(0)("ipn_netdecround").ToString()
         hfRoundCredit.Value = pytc.Rows(0)("ipn_crdecround").ToString()
@@ -639,7 +638,7 @@ Partial Class IP_Disbillpayeealloc
             Dim tamountfnl As Decimal = Math.Round(totlblAmnval, Convert.ToInt32(hfRoundCredit.Value))
             disboutpatmast.DMN_CREDIT = tamountfnl.ToString()
             disboutpatmast.DMN_FINALCREDIT = tamountfnl.ToString()
-            disboutpatmast.DMN_FINALPTPAYABLE = Math.Round(Convert.ToDouble(hidtoplblpatpayval.Value.ToString()), Convert.ToInt32(hfRoundFigure.Value))
+            disboutpatmast.DMN_FINALPTPAYABLE = Math.Round(Convert.ToDouble(hidtoplblpatpayval.Value), Convert.ToInt32(hfRoundFigure.Value))
             disboutpatmast.DMN_PTPAYABLE = roundbilval.ToString()
             disboutpatmast.DMC_SLNO = hiddmcslno.Value
             disboutpatmast.MH_CODE = Session("HoCode").ToString()
@@ -714,7 +713,7 @@ Partial Class IP_Disbillpayeealloc
         If isStatus = False Then
 
         Else
-            If Convert.ToDecimal(IIf(hidDMN_RECVD.Value = "", "0", hidDMN_RECVD.Value)) = Convert.ToDecimal(0) Then
+            If Convert.ToDecimal(IIf(hidDMN_RECVD.Value = "", "0", hidDMN_RECVD.Value)) = 0 Then
 
                 _genFun.ConvertToDate(toplbldateval.InnerHtml + " " + DateTime.Now.ToString("hh:mm:ss tt"), dpddate, "dd/MM/yyyy hh:mm:ss tt")
                 Dim days As Decimal
