@@ -67,7 +67,7 @@ Namespace Cylaza.Mediware.CAS.Core
         End Function
 
         Public Function GetBlockedBillData(ByVal dmcSlno As String) As DataTable
-            Return SqlHelper.Query("SELECT u.usc_name, l.trc_machine, l.trc_osuser FROM billlock l " &
+            Return SqlHelper.Query("SELECT u.usc_name, l.trc_machine FROM billlock l " &
                                    "LEFT JOIN users u ON u.us_code = l.us_code WHERE l.dmc_slno = @slno", "slno", dmcSlno)
         End Function
 
